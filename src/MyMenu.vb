@@ -1,0 +1,3 @@
+Public Class MyMenu
+
+End Class
