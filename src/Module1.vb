@@ -12,7 +12,7 @@ Module Module1
         NomeDir = Percorso
 
         PerBak = Replace(Mid(Now, 1, 10), "/", "")
-        PerBak = PerBak & "_" & Mid(TimeOfDay, 1, 2)
+        PerBak = PerBak & "_" & Format(TimeOfDay, "HH")
         ' The drive letter comes from the executable path, so backups stay on that drive.
         Infunz = Mid(My.Application.Info.DirectoryPath, 1, 1)
 

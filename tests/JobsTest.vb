@@ -22,6 +22,10 @@ Public Class JobsTest
     Private Function Avvia() As String
         Dim avvio As New ProcessStartInfo("mono", "SnapHTML.exe") With {.WorkingDirectory = Cartella}
         avvio.Environment("MONO_IOMAP") = "all"
+        ' A 12-hour clock before 10 o'clock, and the same hour at every start.
+        avvio.Environment("LANG") = "en_US.UTF-8"
+        avvio.Environment("LD_PRELOAD") = "/usr/lib/x86_64-linux-gnu/faketime/libfaketime.so.1"
+        avvio.Environment("FAKETIME") = "@2026-12-15 09:30:00"
         Dim programma = Process.Start(avvio)
         Try
             Do : Threading.Thread.Sleep(500) : Loop Until programma.HasExited OrElse Finestre().Contains(Titolo)
@@ -50,6 +54,7 @@ Public Class JobsTest
         File.WriteAllText(Path.Combine(Cartella, "SnapHTML.vbproj"), "")
         Assert.Contains("""Backup eseguito"":", Avvia())
         Dim ora = Assert.Single(Directory.GetDirectories(PercorsoBak))
+        Assert.EndsWith("_09", ora)
         Assert.Equal({"Module1.vb", "SnapHTML.vbproj"}, Directory.GetFiles(ora).Select(AddressOf Path.GetFileName).OrderBy(Function(f) f))
 
         File.WriteAllText(Path.Combine(Cartella, "AssemblyInfo.vb"), "")
