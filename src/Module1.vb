@@ -1,8 +1,8 @@
 Module Module1
     Sub FaiBackup()
         Dim I As Integer
-        Dim Percorso, NomeDir, Infunz As String
-        Dim Data As Long
+        Dim Percorso, NomeDir, Unita As String
+        Dim Posizione As Long
         Dim PerBak, NomeProgetto As String
 
         Percorso = Replace(My.Application.Info.DirectoryPath, "\bin\Debug", "")
@@ -14,18 +14,18 @@ Module Module1
         PerBak = Replace(Mid(Now, 1, 10), "/", "")
         PerBak = PerBak & "_" & Format(TimeOfDay, "HH")
         ' The drive letter comes from the executable path, so backups stay on that drive.
-        Infunz = Mid(My.Application.Info.DirectoryPath, 1, 1)
+        Unita = Mid(My.Application.Info.DirectoryPath, 1, 1)
 
-        Percorso = Infunz & ":\Procedure"
+        Percorso = Unita & ":\Procedure"
         ' Each level is created in turn, parent before child.
         If Dir(Percorso, vbDirectory) = "" Then MkDir(Percorso)
 
-        Percorso = Infunz & ":\Procedure\BackupGenerale"
+        Percorso = Unita & ":\Procedure\BackupGenerale"
         If Dir(Percorso, vbDirectory) = "" Then MkDir(Percorso)
 
-        Data = InStrRev(NomeDir, "\")
-        NomeProgetto = Mid(NomeDir, Data + 1, 100)
-        Percorso = Infunz & ":\Procedure\BackupGenerale\" & NomeProgetto
+        Posizione = InStrRev(NomeDir, "\")
+        NomeProgetto = Mid(NomeDir, Posizione + 1, 100)
+        Percorso = Unita & ":\Procedure\BackupGenerale\" & NomeProgetto
         If Dir(Percorso, vbDirectory) = "" Then MkDir(Percorso)
 
         Percorso = Percorso & "\" & PerBak
