@@ -56,11 +56,9 @@ Module Module1
     End Sub
 
     Sub Verifica(ByVal PercorsoFile As String, ByVal DirDestinoNomefile As String)
-        Dim a As String
         ' Dir returns an empty string when the file is absent, so missing files are skipped
         ' instead of making FileCopy fail.
-        a = Dir(PercorsoFile, vbArchive)
-        If a <> "" Then FileCopy(PercorsoFile, DirDestinoNomefile)
+        If Dir(PercorsoFile, vbArchive) <> "" Then FileCopy(PercorsoFile, DirDestinoNomefile)
     End Sub
 
     Sub Main()
