@@ -18,7 +18,7 @@ Public Class JobsTest
         If Directory.Exists(PercorsoBak) Then Directory.Delete(PercorsoBak, True)
     End Sub
 
-    ' Runs the programma until its menu window shows; returns the windows that xwininfo lists then.
+    ' Runs the program until its menu window shows; returns the windows that xwininfo lists then.
     Private Function Avvia() As String
         Dim avvio As New ProcessStartInfo("mono", "SnapHTML.exe") With {.WorkingDirectory = Cartella}
         avvio.Environment("MONO_IOMAP") = "all"
