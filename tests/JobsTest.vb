@@ -1,6 +1,3 @@
-Imports System.IO
-Imports Xunit
-
 ' Starts a copy of the built SnapHTML.exe under Mono, as a user does, in a scratch folder.
 Public Class JobsTest
     Implements IDisposable
